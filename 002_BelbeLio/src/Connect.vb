@@ -1194,9 +1194,9 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                     indent += 4
                     queryDefinition = query.SQL
                     Logger.Debug("SQL Query = {0}".PadLeft(indent), queryDefinition)
-                    Logger.Debug("For b: 1 to queryCount-1={0}".PadLeft(indent), queryCount - 1)
+                    Logger.Debug("For b: 1 to queryCount={0}".PadLeft(indent), queryCount)
                     Dim b As Integer
-                    For b = 1 To queryCount - 1
+                    For b = 1 To queryCount
                         Dim querySRCname As String = querySRC(b)  'Just an Example: "mc_trade"
                         Logger.Debug("QuerySRC[{0}] = {1}".PadLeft(indent), b, querySRCname)
                         '
@@ -1209,7 +1209,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
                     Next
                     indent = CInt(IIf((indent - 4) < 0, 0, indent - 4))
-                    Logger.Debug("End (For b: 1 to queryCount-1={0})", queryCount - 1)
+                    Logger.Debug("End (For b: 1 to queryCount={0})", queryCount)
                 End If
                 canAdd = False
             Next
@@ -1725,9 +1725,9 @@ Imports Accessobj = Microsoft.Office.Interop.Access
         End If
     End Function
     ''' <summary>
-    ''' Returns True while the stored trial date is less than 14 days old. Registry value names are
-    ''' not case-sensitive, so "trialDate" reads the "TrialDate" that PopulateRegistry wrote. An
-    ''' empty value is set to today, but this call still returns False.
+    ''' Returns True while the stored trial date is less than 14 days old. It reads the "TrialDate"
+    ''' that PopulateRegistry wrote, by its exact name. An empty value is set to today, but this
+    ''' call still returns False.
     ''' </summary>
     Public Function trialCheck() As Boolean
         Dim storedDate As Date
@@ -1735,9 +1735,9 @@ Imports Accessobj = Microsoft.Office.Interop.Access
         regKey = Registry.LocalMachine
         regKey = regKey.OpenSubKey("SOFTWARE\BelbeLio")
         Dim trialDate As String
-        trialDate = regKey.GetValue("trialDate")
+        trialDate = regKey.GetValue("TrialDate")
         If trialDate = "" Then
-            regKey.SetValue("trialDate", Now.Date.ToShortDateString())
+            regKey.SetValue("TrialDate", Now.Date.ToShortDateString())
             Return False
         Else
             regKey.Close()
@@ -2162,6 +2162,16 @@ Imports Accessobj = Microsoft.Office.Interop.Access
     '
     Private Sub WriteQueryDefs(ByVal queries As DAO.QueryDefs, ByVal indent As Integer)
 
+        ' Logs how many query definitions there are; the Catch behaviour matches WriteDocument.
+        Try
+            Logger.Debug(" ")
+            Logger.Debug("<!--------------- WriteQueryDefs {0} ---------------!>".PadLeft(indent), queries.Count)
+            Logger.Debug(" ")
+        Catch ex As Exception
+            Logger.Debug("Unhandled exception in WriteQueryDefs -- {0}", ex.Message)
+        End Try
+
+        Logger.Debug(" ")
 
     End Sub
 
@@ -2169,6 +2179,18 @@ Imports Accessobj = Microsoft.Office.Interop.Access
     '
     Private Sub WriteQuery(ByVal query As DAO.QueryDef, ByVal indent As Integer)
 
+        ' Logs the query's name and SQL; the Catch behaviour matches WriteDocument.
+        Try
+            Logger.Debug(" ")
+            Logger.Debug("<!----------------- WriteQuery {0} -----------------!>".PadLeft(indent), query.Name)
+            Logger.Debug(" ")
+            indent += 4
+            Logger.Debug("SQL                          {0}".PadLeft(indent), query.SQL)
+        Catch ex As Exception
+            Logger.Debug("Unhandled exception in WriteQuery -- {0}", ex.Message)
+        End Try
+
+        Logger.Debug(" ")
 
     End Sub
 
@@ -2176,6 +2198,16 @@ Imports Accessobj = Microsoft.Office.Interop.Access
     '
     Private Sub WriteTableDef(ByVal def As DAO.TableDef, ByVal indent As Integer)
 
+        ' Logs the table's name; the Catch behaviour matches WriteDocument.
+        Try
+            Logger.Debug(" ")
+            Logger.Debug("<!--------------- WriteTableDef {0} ----------------!>".PadLeft(indent), def.Name)
+            Logger.Debug(" ")
+        Catch ex As Exception
+            Logger.Debug("Unhandled exception in WriteTableDef -- {0}", ex.Message)
+        End Try
+
+        Logger.Debug(" ")
 
     End Sub
 
@@ -2283,7 +2315,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 If Not (accessApp.Modules Is Nothing) Then
                     Logger.Debug("Modules                Count {0}".PadLeft(indent), accessApp.Modules.Count)
                 Else
-                    Logger.Debug("Modules                }".PadLeft(indent))
+                    Logger.Debug("Modules                ".PadLeft(indent))
                 End If
 
                 Logger.Debug("Product Code                 {0}".PadLeft(indent), accessApp.ProductCode)
