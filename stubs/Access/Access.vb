@@ -178,7 +178,7 @@ Namespace Microsoft.Office.Interop.Access
                             Optional ByVal DataMode As AcFormOpenDataMode = AcFormOpenDataMode.acFormEdit,
                             Optional ByVal WindowMode As AcWindowMode = AcWindowMode.acWindowNormal)
             Dim fields() As String = Find("Form", FormName)
-            access.Forms.Add(New Form With {.Name = FormName, .RecordSource = fields(2)})
+            If Not access.Forms.Contains(FormName) Then access.Forms.Add(New Form With {.Name = FormName, .RecordSource = fields(2)})
             If WindowMode <> AcWindowMode.acHidden Then Show(fields, View.ToString())
         End Sub
 
@@ -186,7 +186,7 @@ Namespace Microsoft.Office.Interop.Access
                               Optional ByVal FilterName As Object = Nothing, Optional ByVal WhereCondition As Object = Nothing,
                               Optional ByVal WindowMode As AcWindowMode = AcWindowMode.acWindowNormal)
             Dim fields() As String = Find("Report", ReportName)
-            access.Reports.Add(New Report With {.Name = ReportName, .RecordSource = fields(2)})
+            If Not access.Reports.Contains(ReportName) Then access.Reports.Add(New Report With {.Name = ReportName, .RecordSource = fields(2)})
             If WindowMode <> AcWindowMode.acHidden Then Show(fields, View.ToString())
         End Sub
 

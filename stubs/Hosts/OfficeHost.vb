@@ -4,8 +4,9 @@
 '   both:        click CAPTION
 '   Visio also:  drop MASTER X Y | select SHAPE... | delete | close | page
 ' "OfficeHost access DATABASE" opens the database, registers its Access as running and hands the
-' database to the programs it starts in ACCESS_DATABASE. "OfficeHost visio", finding it, starts an
-' Access on that database, registers it as running and shows the drawing it opens with.
+' database to the programs it starts in ACCESS_DATABASE; while a program that a click started runs,
+' it waits. "OfficeHost visio", finding the database, starts an Access on it, registers it as
+' running and shows the drawing it opens with.
 Imports System.Globalization
 Imports Extensibility
 Imports Microsoft.Office.Core
@@ -60,6 +61,7 @@ Public Module OfficeHost
             Try
                 If verb = "click" Then
                     Click(bars, rest)
+                    WaitForStartedPrograms()
                 ElseIf verb <> "" AndAlso Not command(verb, rest) Then
                     Console.WriteLine("unknown command: " & line)
                 End If
@@ -92,6 +94,24 @@ Public Module OfficeHost
             End If
         Next
         Return Nothing
+    End Function
+
+    ''' <summary>Waits while a program that a click started runs, as Visio started from Access, so that it reads the input meanwhile.</summary>
+    Private Sub WaitForStartedPrograms()
+        Dim self As String = Process.GetCurrentProcess().Id.ToString()
+        While IO.Directory.GetDirectories("/proc").Any(Function(folder) IsRunningChild(folder, self))
+            Threading.Thread.Sleep(200)
+        End While
+    End Sub
+
+    ''' <summary>True when the /proc folder is of a running process whose parent is self.</summary>
+    Private Function IsRunningChild(ByVal folder As String, ByVal self As String) As Boolean
+        Try
+            Dim state() As String = IO.File.ReadAllText(folder & "/stat").Split(")"c).Last().Trim().Split(" "c)
+            Return state(1) = self AndAlso state(0) <> "Z"
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
 
     Private Function VisioCommand(ByVal app As Visio.Application, ByVal verb As String, ByVal rest As String) As Boolean
