@@ -20,9 +20,7 @@ Public Module OfficeHost
         If args.Length = 1 AndAlso args(0) = "visio" Then
             RunVisio(New Visio.Application)
         ElseIf args.Length = 2 AndAlso args(0) = "access" Then
-            Dim accessApp As New Access.Application
-            accessApp.OpenCurrentDatabase(args(1))
-            RunningObjects.Register("Access.Application", accessApp)
+            Dim accessApp As Access.Application = StartAccess(args(1))
             Environment.SetEnvironmentVariable(DatabaseVariable, accessApp.CurrentProject.FullName)
             Run(accessApp, accessApp.CommandBars, "AccessButtons.Connect", Function(verb, rest) False)
         Else
@@ -34,14 +32,18 @@ Public Module OfficeHost
 
     Public Sub RunVisio(ByVal app As Visio.Application)
         Dim database As String = Environment.GetEnvironmentVariable(DatabaseVariable)
-        If Not String.IsNullOrEmpty(database) Then
-            Dim accessApp As New Access.Application
-            accessApp.OpenCurrentDatabase(database)
-            RunningObjects.Register("Access.Application", accessApp)
-        End If
+        If Not String.IsNullOrEmpty(database) Then StartAccess(database)
         Run(app, app.CommandBars, "BelbeLio.Connect", Function(verb, rest) VisioCommand(app, verb, rest),
             Sub() If Not String.IsNullOrEmpty(database) Then PrintPage(app))
     End Sub
+
+    ''' <summary>An Access on the database, registered as running.</summary>
+    Private Function StartAccess(ByVal database As String) As Access.Application
+        Dim accessApp As New Access.Application
+        accessApp.OpenCurrentDatabase(database)
+        RunningObjects.Register("Access.Application", accessApp)
+        Return accessApp
+    End Function
 
     ''' <summary>
     ''' Loads the add-in, runs the commands of standard input (those other than click through

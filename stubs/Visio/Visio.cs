@@ -62,8 +62,7 @@ namespace Microsoft.Office.Interop.Visio
         internal Documents(Application app) { this.app = app; }
 
         public int Count => docs.Count;
-        public Document this[string name] => docs.FirstOrDefault(d => d.Name.Equals(name, StringComparison.OrdinalIgnoreCase))
-            ?? throw new ArgumentException("No document named " + name);
+        public Document this[string name] => Find(name) ?? throw new ArgumentException("No document named " + name);
         internal Document ActiveDrawing => docs.LastOrDefault(d => d.Pages.Count > 0);
         public IEnumerator GetEnumerator() => docs.GetEnumerator();
 
@@ -71,8 +70,7 @@ namespace Microsoft.Office.Interop.Visio
         public Document Open(string FileName)
         {
             var name = FileName.Substring(FileName.LastIndexOfAny(new[] { '\\', '/' }) + 1);
-            var open = docs.FirstOrDefault(d => d.Name.Equals(name, StringComparison.OrdinalIgnoreCase));
-            if (open != null) return open;
+            if (Find(name) != null) return Find(name);
             var doc = new Document(app, name, FileName);
             foreach (var line in File.ReadAllLines(FileName).Where(l => l.Trim() != ""))
                 doc.Masters.Add(new Master(app, doc, line.Trim(), doc.Masters.Count + 1));
@@ -91,6 +89,7 @@ namespace Microsoft.Office.Interop.Visio
         }
 
         internal void Remove(Document doc) => docs.Remove(doc);
+        private Document Find(string name) => docs.FirstOrDefault(d => d.Name.Equals(name, StringComparison.OrdinalIgnoreCase));
     }
 
     public class Document
