@@ -252,7 +252,7 @@ namespace Microsoft.Office.Interop.Visio
         public Cell Cells(string localeSpecificCellName)
         {
             if (!cells.TryGetValue(localeSpecificCellName, out var cell))
-                cells[localeSpecificCellName] = cell = new Cell(this, localeSpecificCellName);
+                cells[localeSpecificCellName] = cell = new Cell(this);
             return cell;
         }
 
@@ -267,14 +267,9 @@ namespace Microsoft.Office.Interop.Visio
 
     public class Cell
     {
-        internal Cell(Shape shape, string name)
-        {
-            Shape = shape;
-            Name = name;
-        }
+        internal Cell(Shape shape) { Shape = shape; }
 
         public Shape Shape { get; }
-        public string Name { get; }
         public double ResultIU { get; set; }
         /// <summary>The shape this cell's end is glued to, if any.</summary>
         public Shape GluedTo { get; private set; }
