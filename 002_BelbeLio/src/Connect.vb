@@ -54,8 +54,8 @@ Imports Accessobj = Microsoft.Office.Interop.Access
     Dim db As dao.Database
     ''' <summary>
     ''' Access instance used to read form and report record sources in drawDB, and to open objects
-    ''' from the menu commands. It is Nothing after drawDB quits an instance that OpenDB started
-    ''' itself.
+    ''' from the menu commands. It is Nothing after drawDB, or a failed OpenDB, quits an instance
+    ''' that OpenDB started itself.
     ''' </summary>
     Dim dbObj As Accessobj.Application
     ''' <summary>
@@ -438,9 +438,9 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 Dim dFile As New OpenFileDialog()
                 dFile.Filter = "Access Files|*.mdb"
                 Dim DBC As Accessobj.Application
-                ' The return value is overwritten for each matching shape. In a mixed selection,
-                ' the answer for the last Access shape decides whether Visio deletes the whole
-                ' selection.
+                ' Visio deletes the whole selection or none of it. A No cancels the deletion, but
+                ' once a Yes has deleted an object, its shape must go and the selection is deleted.
+                Dim deleted As Boolean
                 For Each element In Selection
                     If element.Master.Name = "Table" Then
                         ' the name passed is in the form "Table_[name]"
@@ -472,7 +472,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                             If MsgBox("Are you sure you want to delete this item?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                                 ' Table should be deleted
                                 DBC.DoCmd.DeleteObject(Accessobj.AcObjectType.acTable, newName)
-                                vsoApplication_QueryCancelSelectionDelete = False
+                                deleted = True
                                 ' We are done with the object in Access, close it
                                 DBC.CloseCurrentDatabase()
                             Else
@@ -505,7 +505,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                             If MsgBox("Are you sure you want to delete this item?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                                 ' Query should be deleted
                                 DBC.DoCmd.DeleteObject(Accessobj.AcObjectType.acQuery, newName)
-                                vsoApplication_QueryCancelSelectionDelete = False
+                                deleted = True
                                 ' We are done with the object in Access, close it
                                 DBC.CloseCurrentDatabase()
                             Else
@@ -538,7 +538,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                             If MsgBox("Are you sure you want to delete this item?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                                 ' Report should be deleted
                                 DBC.DoCmd.DeleteObject(Accessobj.AcObjectType.acReport, newName)
-                                vsoApplication_QueryCancelSelectionDelete = False
+                                deleted = True
                                 ' We are done with the object in Access, close it
                                 DBC.CloseCurrentDatabase()
                             Else
@@ -571,7 +571,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                             If MsgBox("Are you sure you want to delete this item?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                                 ' Form should be deleted
                                 DBC.DoCmd.DeleteObject(Accessobj.AcObjectType.acForm, newName)
-                                vsoApplication_QueryCancelSelectionDelete = False
+                                deleted = True
                                 ' We are done with the object in Access, close it
                                 DBC.CloseCurrentDatabase()
                             Else
@@ -581,6 +581,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
                     End If
                 Next
+                If deleted Then vsoApplication_QueryCancelSelectionDelete = False
                 ' Release references
                 Selection = Nothing
                 DBC = Nothing
@@ -850,6 +851,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                     End If
                 Catch ex As Exception
                     Logger.ErrorMsg("OpenDB_3: {0}", ex.Message)
+                    Rv = -1
                 End Try
             End If
             'activate Access
@@ -900,6 +902,11 @@ Imports Accessobj = Microsoft.Office.Interop.Access
             MsgBox(ex.ToString)
             Rv = -1
         End Try
+        ' drawDB quits the Access instance started here, but it runs only on success.
+        If Rv = -1 And bCloseAccess And dbObj IsNot Nothing Then
+            dbObj.Quit()
+            dbObj = Nothing
+        End If
 
         Logger.Trace("Exit  OpenDB")
         ' Callers treat 0 as success: menuItem3_Click compares with 0, and OnStartupComplete uses
@@ -1432,6 +1439,15 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 Logger.Log("Key {0} / Value {1}".PadLeft(4), de.Key, de.Value)
             End While
             Logger.Log("Exception : {0}".PadLeft(4), ex.ToString)
+            ' As at the end of a drawing: quit the Access instance started by OpenDB, close db.
+            Try
+                If bCloseAccess Then
+                    dbObj.Quit(Accessobj.AcQuitOption.acQuitSaveAll)
+                    dbObj = Nothing
+                End If
+                db.Close()
+            Catch exClose As Exception
+            End Try
         End Try
         '
         playpage = Nothing
