@@ -4,7 +4,7 @@ Imports Xunit
 Public Class AccessButtonsTests
     Inherits HostTest
 
-    ''' <summary>J1: loaded by Access, the add-in puts its popup with two buttons on "Menu Bar".</summary>
+    ''' <summary>Loaded by Access, the add-in puts its popup with two buttons on "Menu Bar".</summary>
     <Fact> Public Sub LoadsItsMenuOnTheMenuBar()
         RunHost(Sub() OfficeHost.Main({"access", MakeDatabase(SmallDatabase)}), "")
 
@@ -13,7 +13,7 @@ Public Class AccessButtonsTests
         Assert.Equal({"Open Database in Visio", "ProductSite.example"}, Captions(menu.Controls))
     End Sub
 
-    ''' <summary>J2, J3: each button starts its program, here a script first on PATH that records its call.</summary>
+    ''' <summary>Each button starts its program, here a script first on PATH that records its call.</summary>
     <Fact> Public Sub ButtonsStartVisioAndTheProductSite()
         Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)

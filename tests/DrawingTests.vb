@@ -7,7 +7,7 @@ Public Class DrawingTests
     Inherits HostTest
 
     ''' <summary>
-    ''' J9: Graph Access draws the chosen database by drawDB's rules. It holds a system table, a hidden
+    ''' Graph Access draws the chosen database by drawDB's rules. It holds a system table, a hidden
     ''' query, a table with a space in its name, an INTO query, queries on other queries (the first on
     ''' the last), a form on a query whose name holds a table's, and a report on a table.
     ''' </summary>
@@ -41,7 +41,7 @@ Public Class DrawingTests
         Assert.Null(RunningAccess())
     End Sub
 
-    ''' <summary>J8: started beside a running Access, BelbeLio draws its database and leaves that Access open.</summary>
+    ''' <summary>Started beside a running Access, BelbeLio draws its database and leaves that Access open.</summary>
     <Fact> Public Sub DrawsTheRunningAccessDatabaseAtStart()
         Dim database As String = MakeDatabase(SmallDatabase)
 
@@ -54,12 +54,12 @@ Public Class DrawingTests
         Assert.Equal(Path.GetFileName(database), RunningAccess().CurrentProject.Name)
     End Sub
 
-    ''' <summary>J8: with no Access running, nothing is drawn and no error is shown.</summary>
+    ''' <summary>With no Access running, nothing is drawn and no error is shown.</summary>
     <Fact> Public Sub DrawsNothingWithoutARunningAccess()
         Assert.Equal("Drawing1, Page-1: 0 shapes", RunVisio(New Visio.Application, Nothing, "page").Trim())
     End Sub
 
-    ''' <summary>J15: a drawing run logs its trace and debug lines, and every dump runs to its end.</summary>
+    ''' <summary>A drawing run logs its trace and debug lines, and every dump runs to its end.</summary>
     <Fact> Public Sub LogsTheDrawingAndItsDumps()
         Dim log As New StringWriter
         Dim listener As New TextWriterTraceListener(log)

@@ -9,7 +9,7 @@ Public Class EditingTests
     Private ReadOnly database As String = MakeDatabase(SmallDatabase)
     Private Const AllFour As String = "select Table_Customers Query_qCustomers Form_fCustomers Report_rCustomers"
 
-    ''' <summary>J10: Design View opens each selected object in design view; a connector is no Access object.</summary>
+    ''' <summary>Design View opens each selected object in design view; a connector is no Access object.</summary>
     <Fact> Public Sub DesignViewOpensTheSelectedObjects()
         Dim output As String = RunVisio(New Visio.Application, database,
             AllFour & vbLf & "click Access–Design View" & vbLf & "select Dynamic connector.3" & vbLf & "click Access–Design View", Press("OK"))
@@ -19,7 +19,7 @@ Public Class EditingTests
         Assert.Contains("Please Select A Valid Object2", Dialogs.Shown(1))
     End Sub
 
-    ''' <summary>J11: Open Object opens each selected object in normal view, a report in preview.</summary>
+    ''' <summary>Open Object opens each selected object in normal view, a report in preview.</summary>
     <Fact> Public Sub OpenObjectOpensTheSelectedObjects()
         Dim output As String = RunVisio(New Visio.Application, database, AllFour & vbLf & "click Access–Open Object")
 
@@ -27,7 +27,7 @@ Public Class EditingTests
                         "Access: Form fCustomers opened in acNormal" & vbLf & "Access: Report rCustomers opened in acViewPreview", output)
     End Sub
 
-    ''' <summary>J12: a dropped master opens a new object of its kind on the database.</summary>
+    ''' <summary>A dropped master opens a new object of its kind on the database.</summary>
     <Fact> Public Sub DroppedMasterOpensANewObject()
         Dim output As String = RunVisio(New Visio.Application, database, "drop Table 2 2" & vbLf & "drop Report 2 1")
 
@@ -35,14 +35,14 @@ Public Class EditingTests
                         "Access: new Report window on " & Path.GetFileName(database), output)
     End Sub
 
-    ''' <summary>J12: with no database known, the drop asks for one; cancelling removes the dropped shape.</summary>
+    ''' <summary>With no database known, the drop asks for one; cancelling removes the dropped shape.</summary>
     <Fact> Public Sub CancelledDropRemovesTheShape()
         Dim output As String = RunVisio(New Visio.Application, Nothing, "drop Query 2 2" & vbLf & "page", Press("Cancel"))
 
         Assert.Equal("Drawing1, Page-1: 0 shapes", output.Trim())
     End Sub
 
-    ''' <summary>J13: Yes deletes the object from the database and the shape goes; No keeps both.</summary>
+    ''' <summary>Yes deletes the object from the database and the shape goes; No keeps both.</summary>
     <Fact> Public Sub DeletedShapeDeletesItsObjectOnYes()
         Dim output As String = RunVisio(New Visio.Application, database,
             "select Table_Customers" & vbLf & "delete" & vbLf & "select Query_qCustomers" & vbLf & "delete" & vbLf & "page", Press("Yes"), Press("No"))
@@ -55,7 +55,7 @@ Public Class EditingTests
         Assert.Equal(SmallDatabase.Skip(1), File.ReadAllLines(database))
     End Sub
 
-    ''' <summary>J14: closing a drawing forgets the database, so a delete asks for it again; no file cancels the delete.</summary>
+    ''' <summary>Closing a drawing forgets the database, so a delete asks for it again; no file cancels the delete.</summary>
     <Fact> Public Sub ClosedDrawingForgetsTheDatabase()
         Dim output As String = RunVisio(New Visio.Application, database,
             "click Graph Access" & vbLf & "close" & vbLf & "select Table_Customers" & vbLf & "delete" & vbLf & "page", Choose(database), Press("Cancel"))

@@ -9,7 +9,7 @@ Public Class LicenceTests
         Return Registry.LocalMachine.OpenSubKey("SOFTWARE\BelbeLio")
     End Function
 
-    ''' <summary>J4: OnConnection makes the key once, with today's TrialDate, and leaves an existing key alone.</summary>
+    ''' <summary>OnConnection makes the key once, with today's TrialDate, and leaves an existing key alone.</summary>
     <Fact> Public Sub ConnectionMakesTheTrialKeyOnce()
         Dim addIn As New BelbeLio.Connect
         addIn.OnConnection(New Visio.Application, Extensibility.ext_ConnectMode.ext_cm_Startup, Nothing, New Object() {})
@@ -22,7 +22,7 @@ Public Class LicenceTests
         Assert.Equal("01/02/2020", StoredKey().GetValue("TrialDate"))
     End Sub
 
-    ''' <summary>J5, J6: a fresh install shows TrialPeriod, then loads its three menu buttons.</summary>
+    ''' <summary>A fresh install shows TrialPeriod, then loads its three menu buttons.</summary>
     <Fact> Public Sub FreshInstallShowsTheTrialThenLoads()
         Dim app As New Visio.Application
         RunVisio(app, Nothing, "")
@@ -31,7 +31,7 @@ Public Class LicenceTests
         Assert.Equal({"Access–Design View", "Access–Open Object", "Graph Access"}, Captions(app.CommandBars("Drawing Object Selected").Controls))
     End Sub
 
-    ''' <summary>J5, J7: past the trial, TrialEnd stores what is typed into it, and a wrong key leaves BelbeLio unloaded.</summary>
+    ''' <summary>Past the trial, TrialEnd stores what is typed into it, and a wrong key leaves BelbeLio unloaded.</summary>
     <Fact> Public Sub TrialOverStoresAndRefusesAWrongKey()
         Dim key As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\BelbeLio")
         key.SetValue("TrialDate", Today.AddDays(-20).ToShortDateString())
