@@ -8,15 +8,15 @@ Imports Extensibility
 
 <GuidAttribute("3FD5BCC8-EFA3-4A54-A0D2-CF3ECCCDA176"), ProgId("AccessButtons.Connect")> Public Class Connect
     Implements Extensibility.IDTExtensibility2
-    Public vsoApplication As Microsoft.Office.Interop.Access.Application
+    Public accessApplication As Microsoft.Office.Interop.Access.Application
     Private applicationObject, addInInstance As Object
     ''' <summary>
     ''' These are fields, not locals, so the buttons stay referenced and their Click handlers
     ''' keep firing.
     ''' </summary>
-    Public WithEvents menuButton As CommandBarButton
-    Public WithEvents menuButton2 As CommandBarButton
-    Public menu3 As CommandBarPopup
+    Public WithEvents visioButton As CommandBarButton
+    Public WithEvents productSiteButton As CommandBarButton
+    Public belbeLioMenu As CommandBarPopup
 
     Sub OnBeginShutdown(ByRef custom As System.Array) Implements IDTExtensibility2.OnBeginShutdown
     End Sub
@@ -25,8 +25,8 @@ Imports Extensibility
     End Sub
 
     Sub OnStartupComplete(ByRef custom As System.Array) Implements IDTExtensibility2.OnStartupComplete
-        ' Runs after OnConnection, which has already set vsoApplication.
-        addMouse()
+        ' Runs after OnConnection, which has already set accessApplication.
+        addMenu()
 
     End Sub
 
@@ -38,31 +38,31 @@ Imports Extensibility
         addInInstance = addInInst
         ' Option Strict Off allows this implicit cast, which throws at run time if the host is
         ' not Access.
-        vsoApplication = application
+        accessApplication = application
     End Sub
 
-    Sub addMouse()
+    Sub addMenu()
         Try
             Dim CommandBarsObj As Microsoft.Office.Core.CommandBars
             Dim CommandBarObj As Microsoft.Office.Core.CommandBar
 
-            CommandBarsObj = vsoApplication.CommandBars
+            CommandBarsObj = accessApplication.CommandBars
             CommandBarObj = CommandBarsObj.Item("Menu Bar")
 
             ' Temporary controls are not saved by the host, so each start adds the menu afresh
             ' without duplicates.
-            menu3 = CommandBarObj.Controls.Add(Type:=MsoControlType.msoControlPopup, Temporary:=True)
+            belbeLioMenu = CommandBarObj.Controls.Add(Type:=MsoControlType.msoControlPopup, Temporary:=True)
 
             ' The ampersand makes L the menu's access key.
-            menu3.Caption = "&BelbeLio"
+            belbeLioMenu.Caption = "&BelbeLio"
 
-            menuButton = menu3.Controls.Add(Type:=MsoControlType.msoControlButton, Temporary:=True)
+            visioButton = belbeLioMenu.Controls.Add(Type:=MsoControlType.msoControlButton, Temporary:=True)
 
-            menuButton.Caption = "Open Database in Visio"
+            visioButton.Caption = "Open Database in Visio"
 
-            menuButton2 = menu3.Controls.Add(Type:=MsoControlType.msoControlButton, Temporary:=True)
+            productSiteButton = belbeLioMenu.Controls.Add(Type:=MsoControlType.msoControlButton, Temporary:=True)
 
-            menuButton2.Caption = "ProductSite.example"
+            productSiteButton.Caption = "ProductSite.example"
 
         Catch ex As Exception
             ' If "Menu Bar" is missing or any Add fails, the menu stays partly built.
@@ -71,13 +71,13 @@ Imports Extensibility
     End Sub
 
 
-    Private Sub menuButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles menuButton.Click
+    Private Sub visioButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles visioButton.Click
 
         Process.Start("visio.exe")
 
     End Sub
 
-    Private Sub menuButton2_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles menuButton2.Click
+    Private Sub productSiteButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles productSiteButton.Click
 
         Process.Start("iexplore.exe", "http://www.productsite.example/")
 
