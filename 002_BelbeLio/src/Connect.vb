@@ -4,7 +4,7 @@ Imports Microsoft.Win32
 Imports System.Windows.Forms
 Imports Visio = Microsoft.Office.Interop.Visio
 Imports Office = Microsoft.Office.Core
-Imports Accessobj = Microsoft.Office.Interop.Access
+Imports Access = Microsoft.Office.Interop.Access
 
 ''' <summary>
 ''' The GUID and ProgId are how COM registration finds and creates this add-in. Changing either one
@@ -51,13 +51,13 @@ Imports Accessobj = Microsoft.Office.Interop.Access
     ''' </summary>
     Private VisApp2 As Visio.Application
     ' Define database variables.
-    Dim db As dao.Database
+    Dim db As DAO.Database
     ''' <summary>
     ''' Access instance used to read form and report record sources in drawDB, and to open objects
     ''' from the menu commands. It is Nothing after drawDB, or a failed OpenDB, quits an instance
     ''' that OpenDB started itself.
     ''' </summary>
-    Dim dbObj As Accessobj.Application
+    Dim dbObj As Access.Application
     ''' <summary>
     ''' True when OpenDB started its own Access instance, so drawDB quits it afterwards. False when
     ''' OpenDB attached to an Access instance that was already running; drawDB then leaves that
@@ -324,14 +324,14 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
                         ' if user hit cancel, otherwise continue
                         If Not dbCanceled Then
-                            Dim AccessApp As New Accessobj.Application
+                            Dim AccessApp As New Access.Application
                             ' connect to active access instance
                             AccessApp = GetObject(db_filename, "access.application")
                             ' GetObject with a file path binds to an Access instance holding that
                             ' file. Making it visible lets the user see the new-object window that
                             ' RunCommand opens next.
                             AccessApp.Visible = True
-                            AccessApp.RunCommand(Accessobj.AcCommand.acCmdNewObjectTable)
+                            AccessApp.RunCommand(Access.AcCommand.acCmdNewObjectTable)
                         End If
                     ElseIf master.Name = "Query" Then
                         ' get database filename to open
@@ -350,11 +350,11 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
                         ' if user hit cancel, otherwise continue
                         If Not dbCanceled Then
-                            Dim AccessApp As New Accessobj.Application
+                            Dim AccessApp As New Access.Application
                             ' connect to active access instance
                             AccessApp = GetObject(db_filename, "access.application")
                             AccessApp.Visible = True
-                            AccessApp.RunCommand(Accessobj.AcCommand.acCmdNewObjectQuery)
+                            AccessApp.RunCommand(Access.AcCommand.acCmdNewObjectQuery)
                         End If
                     ElseIf master.Name = "Report" Then
                         ' get database filename to open
@@ -373,11 +373,11 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
                         ' if user hit cancel, otherwise continue
                         If Not dbCanceled Then
-                            Dim AccessApp As New Accessobj.Application
+                            Dim AccessApp As New Access.Application
                             ' connect to active access instance
                             AccessApp = GetObject(db_filename, "access.application")
                             AccessApp.Visible = True
-                            AccessApp.RunCommand(Accessobj.AcCommand.acCmdNewObjectReport)
+                            AccessApp.RunCommand(Access.AcCommand.acCmdNewObjectReport)
                         End If
                     ElseIf master.Name = "Form" Then
                         ' get database filename to open
@@ -396,11 +396,11 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
                         ' if user hit cancel, otherwise continue
                         If Not dbCanceled Then
-                            Dim AccessApp As New Accessobj.Application
+                            Dim AccessApp As New Access.Application
                             ' connect to active access instance
                             AccessApp = GetObject(db_filename, "access.application")
                             AccessApp.Visible = True
-                            AccessApp.RunCommand(Accessobj.AcCommand.acCmdNewObjectForm)
+                            AccessApp.RunCommand(Access.AcCommand.acCmdNewObjectForm)
                         End If
                     End If
                 End If
@@ -437,7 +437,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 ' MDB files, which is the file type for access databases
                 Dim dFile As New OpenFileDialog()
                 dFile.Filter = "Access Files|*.mdb"
-                Dim DBC As Accessobj.Application
+                Dim DBC As Access.Application
                 ' Visio deletes the whole selection or none of it. A No cancels the deletion, but
                 ' once a Yes has deleted an object, its shape must go and the selection is deleted.
                 Dim deleted As Boolean
@@ -460,7 +460,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
 
                         If Not dbCanceled Then
-                            DBC = New Accessobj.Application ' Instantiate an instance of a DB type
+                            DBC = New Access.Application ' Instantiate an instance of a DB type
                             DBC = GetObject(db_filename, "access.application")
                             ' Access's own confirmation for object deletions is switched on before
                             ' DeleteObject runs. The object name comes from the shape name drawDB
@@ -471,7 +471,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                             ' Make sure we want to delete it before we nuke it
                             If MsgBox("Are you sure you want to delete this item?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                                 ' Table should be deleted
-                                DBC.DoCmd.DeleteObject(Accessobj.AcObjectType.acTable, newName)
+                                DBC.DoCmd.DeleteObject(Access.AcObjectType.acTable, newName)
                                 deleted = True
                                 ' We are done with the object in Access, close it
                                 DBC.CloseCurrentDatabase()
@@ -496,7 +496,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
 
                         If Not dbCanceled Then
-                            DBC = New Accessobj.Application ' Instantiate an instance of a DB type
+                            DBC = New Access.Application ' Instantiate an instance of a DB type
                             DBC = GetObject(db_filename, "access.application")
                             DBC.SetOption("Confirm Document Deletions", True)
                             ' Strip off the "Query_" prefix - the actual Query.Name is just "name"
@@ -504,7 +504,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                             ' Make sure we want to delete it before we nuke it
                             If MsgBox("Are you sure you want to delete this item?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                                 ' Query should be deleted
-                                DBC.DoCmd.DeleteObject(Accessobj.AcObjectType.acQuery, newName)
+                                DBC.DoCmd.DeleteObject(Access.AcObjectType.acQuery, newName)
                                 deleted = True
                                 ' We are done with the object in Access, close it
                                 DBC.CloseCurrentDatabase()
@@ -529,7 +529,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
 
                         If Not dbCanceled Then
-                            DBC = New Accessobj.Application ' Instantiate an instance of a DB type
+                            DBC = New Access.Application ' Instantiate an instance of a DB type
                             DBC = GetObject(db_filename, "access.application")
                             DBC.SetOption("Confirm Document Deletions", True)
                             ' Strip off the "Report_" prefix - the name of the object is just "name"
@@ -537,7 +537,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                             ' Make sure we want to delete it before we nuke it
                             If MsgBox("Are you sure you want to delete this item?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                                 ' Report should be deleted
-                                DBC.DoCmd.DeleteObject(Accessobj.AcObjectType.acReport, newName)
+                                DBC.DoCmd.DeleteObject(Access.AcObjectType.acReport, newName)
                                 deleted = True
                                 ' We are done with the object in Access, close it
                                 DBC.CloseCurrentDatabase()
@@ -562,7 +562,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                         End If
 
                         If Not dbCanceled Then
-                            DBC = New Accessobj.Application ' Instantiate an instance of a DB type
+                            DBC = New Access.Application ' Instantiate an instance of a DB type
                             DBC = GetObject(db_filename, "access.application")
                             DBC.SetOption("Confirm Document Deletions", True)
                             ' Strip off the "Form_" prefix - the name of the object is just "name"
@@ -570,7 +570,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                             ' Make sure we want to delete it before we nuke it
                             If MsgBox("Are you sure you want to delete this item?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                                 ' Form should be deleted
-                                DBC.DoCmd.DeleteObject(Accessobj.AcObjectType.acForm, newName)
+                                DBC.DoCmd.DeleteObject(Access.AcObjectType.acForm, newName)
                                 deleted = True
                                 ' We are done with the object in Access, close it
                                 DBC.CloseCurrentDatabase()
@@ -625,7 +625,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
             ' OpenDB attached to an Access instance that was already running. When OpenDB started
             ' its own instance, drawDB has quit it and set dbObj to Nothing, and the calls below
             ' go to the Catch.
-            Dim theAccessApp As Accessobj.Application = dbObj
+            Dim theAccessApp As Access.Application = dbObj
 
             Dim vsoShape
             Dim strShpName As String
@@ -642,7 +642,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 If vsoShape.Master.Name = "Table" Then
                     theAccessApp = dbObj
                     Logger.Debug("edit_designView: whatev.OpenTable({0}, AcView.acViewDesign)", strShpName)
-                    theAccessApp.DoCmd.OpenTable(strShpName, Accessobj.AcView.acViewDesign, Accessobj.AcOpenDataMode.acEdit)
+                    theAccessApp.DoCmd.OpenTable(strShpName, Access.AcView.acViewDesign, Access.AcOpenDataMode.acEdit)
                     vsoApplication.DoCmd(1865)
                     ' Restore acts on the Access window just opened, so it is shown at normal size
                     ' rather than minimized or maximized.
@@ -650,19 +650,19 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                     Logger.Debug("Table End")
                 ElseIf vsoShape.Master.Name = "Query" Then
                     Logger.Debug("edit_designView: whatev.OpenQuery({0}, AcView.acViewDesign)", strShpName)
-                    theAccessApp.DoCmd.OpenQuery(strShpName, Accessobj.AcView.acViewDesign, Accessobj.AcOpenDataMode.acEdit)
+                    theAccessApp.DoCmd.OpenQuery(strShpName, Access.AcView.acViewDesign, Access.AcOpenDataMode.acEdit)
                     vsoApplication.DoCmd(1865)
                     theAccessApp.DoCmd.Restore()
                     Logger.Debug("Query End")
                 ElseIf vsoShape.Master.Name = "Report" Then
                     Logger.Debug("edit_designView: whatev.OpenReport({0}, AcView.acViewDesign)", strShpName)
-                    theAccessApp.DoCmd.OpenReport(strShpName, Accessobj.AcView.acViewDesign)
+                    theAccessApp.DoCmd.OpenReport(strShpName, Access.AcView.acViewDesign)
                     vsoApplication.DoCmd(1865)
                     theAccessApp.DoCmd.Restore()
                     Logger.Debug("Report End")
                 ElseIf vsoShape.Master.Name = "Form" Then
                     Logger.Debug("edit_designView: whatev.OpenForm({0}, AcView.acViewDesign)", strShpName)
-                    theAccessApp.DoCmd.OpenForm(strShpName, Accessobj.AcFormView.acDesign)
+                    theAccessApp.DoCmd.OpenForm(strShpName, Access.AcFormView.acDesign)
                     vsoApplication.DoCmd(1865)
                     theAccessApp.DoCmd.Restore()
                     Logger.Debug("Report End")
@@ -700,7 +700,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
             Dim visioSelected As Visio.Selection
             visioSelected = visioApp.ActiveWindow.Selection
 
-            Dim theAccessApp As Accessobj.Application = dbObj
+            Dim theAccessApp As Access.Application = dbObj
             Dim vsoShape
             Dim strShpName As String
             For Each vsoShape In visioSelected
@@ -711,13 +711,13 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 '  is the one that happens to be the active Access application
                 If vsoShape.Master.Name = "Table" Then
                     Logger.Debug("edit_openView: whatev.OpenTable({0}, AcView.acViewNormal)", strShpName)
-                    theAccessApp.DoCmd.OpenTable(strShpName, Accessobj.AcView.acViewNormal, Accessobj.AcOpenDataMode.acEdit)
+                    theAccessApp.DoCmd.OpenTable(strShpName, Access.AcView.acViewNormal, Access.AcOpenDataMode.acEdit)
                     vsoApplication.DoCmd(1865)
                     theAccessApp.DoCmd.Restore()
                     Logger.Debug("Table End")
                 ElseIf vsoShape.Master.Name = "Query" Then
                     Logger.Debug("edit_openView: whatev.OpenQuery({0}, AcView.acViewNormal)", strShpName)
-                    theAccessApp.DoCmd.OpenQuery(strShpName, Accessobj.AcView.acViewNormal, Accessobj.AcOpenDataMode.acEdit)
+                    theAccessApp.DoCmd.OpenQuery(strShpName, Access.AcView.acViewNormal, Access.AcOpenDataMode.acEdit)
                     vsoApplication.DoCmd(1865)
                     theAccessApp.DoCmd.Restore()
                     Logger.Debug("Query End")
@@ -725,13 +725,13 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                     Logger.Debug("edit_openView: whatev.OpenReport({0}, AcView.acViewPreview)", strShpName)
                     ' Preview is used because opening a report in normal view sends it straight to
                     ' the printer.
-                    theAccessApp.DoCmd.OpenReport(strShpName, Accessobj.AcView.acViewPreview)
+                    theAccessApp.DoCmd.OpenReport(strShpName, Access.AcView.acViewPreview)
                     vsoApplication.DoCmd(1865)
                     theAccessApp.DoCmd.Restore()
                     Logger.Debug("Report End")
                 ElseIf vsoShape.Master.Name = "Form" Then
                     Logger.Debug("edit_openView: whatev.OpenForm({0}, AcView.acViewNormal)", strShpName)
-                    theAccessApp.DoCmd.OpenForm(strShpName, Accessobj.AcFormView.acNormal)
+                    theAccessApp.DoCmd.OpenForm(strShpName, Access.AcFormView.acNormal)
                     vsoApplication.DoCmd(1865)
                     theAccessApp.DoCmd.Restore()
                     Logger.Debug("Report End")
@@ -862,7 +862,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
             If dbObj Is Nothing Then
                 Logger.Debug("OpenDB: dbObj = null")
                 bCloseAccess = True
-                dbObj = New Accessobj.Application
+                dbObj = New Access.Application
                 Logger.Debug("OpenDB: GetObject(, ""access.application"") = {0}", dbObj)
                 Logger.Debug("OpenDB: bCloseAccess = {0}", bCloseAccess)
                 ' Only a prompted call asks for a file here. An unprompted call that got no name
@@ -1264,9 +1264,9 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 WriteShape(shpTable, indent)
 
                 ' open the form hidden to get the recordsource of the form
-                dbObj.DoCmd.OpenForm(Document.name, Accessobj.AcFormView.acNormal, , , Accessobj.AcFormOpenDataMode.acFormReadOnly, Accessobj.AcWindowMode.acHidden)
+                dbObj.DoCmd.OpenForm(Document.name, Access.AcFormView.acNormal, , , Access.AcFormOpenDataMode.acFormReadOnly, Access.AcWindowMode.acHidden)
                 Dim stringForm As String = dbObj.Forms(Document.Name).RecordSource
-                dbObj.DoCmd.Close(Accessobj.AcObjectType.acForm, Document.name, Accessobj.AcCloseSave.acSaveNo)
+                dbObj.DoCmd.Close(Access.AcObjectType.acForm, Document.name, Access.AcCloseSave.acSaveNo)
 
                 Logger.Trace("dbObj.Forms({0}).RecordSource = {1}".PadLeft(indent), Document.Name, stringForm)
                 Logger.Trace("stringForm = {0}".PadLeft(indent), stringForm)
@@ -1356,11 +1356,11 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 WriteShape(shpTable, indent)
 
                 ' open the report hidden to get the recordsource of the report
-                dbObj.DoCmd.OpenReport(Document.name, Accessobj.AcView.acViewPreview, , , Accessobj.AcWindowMode.acHidden)
+                dbObj.DoCmd.OpenReport(Document.name, Access.AcView.acViewPreview, , , Access.AcWindowMode.acHidden)
                 ' Same hidden open, read and close as for forms. Preview is used so that opening
                 ' the report does not print it.
                 Dim stringReport As String = dbObj.Reports(Document.Name).RecordSource
-                dbObj.DoCmd.Close(Accessobj.AcObjectType.acReport, Document.name, Accessobj.AcCloseSave.acSaveNo)
+                dbObj.DoCmd.Close(Access.AcObjectType.acReport, Document.name, Access.AcCloseSave.acSaveNo)
 
 
                 Logger.Trace("For b: 1 to queryCount={0}".PadLeft(indent), queryCount)
@@ -1421,7 +1421,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
                 ' objects in it first, and errors while quitting are ignored.
                 Try
                     dbObj.CloseCurrentDatabase()
-                    dbObj.Quit(Accessobj.AcQuitOption.acQuitSaveAll)
+                    dbObj.Quit(Access.AcQuitOption.acQuitSaveAll)
                     dbObj = Nothing
                 Catch ex As Exception
                 End Try
@@ -1442,7 +1442,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
             ' As at the end of a drawing: quit the Access instance started by OpenDB, close db.
             Try
                 If bCloseAccess Then
-                    dbObj.Quit(Accessobj.AcQuitOption.acQuitSaveAll)
+                    dbObj.Quit(Access.AcQuitOption.acQuitSaveAll)
                     dbObj = Nothing
                 End If
                 db.Close()
@@ -2229,7 +2229,7 @@ Imports Accessobj = Microsoft.Office.Interop.Access
 
     ' WriteApplication: Takes a Access.Application object and a indent value
     '
-    Public Sub WriteApplication(ByVal accessApp As Accessobj.Application, ByVal indent As Integer)
+    Public Sub WriteApplication(ByVal accessApp As Access.Application, ByVal indent As Integer)
 
         ' Does nothing for Nothing. Otherwise it logs the Access instance's properties, and the
         ' Catch behaviour matches WriteDocument.
