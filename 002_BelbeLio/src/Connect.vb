@@ -37,13 +37,13 @@ Imports Access = Microsoft.Office.Interop.Access
     '
     '-----------------------------------------------------------------------------------------
     ' adding commands and menus as menu items
-    Public WithEvents menuItem As Office.CommandBarButton
+    Public WithEvents designViewButton As Office.CommandBarButton
     ''' <summary>
     ''' The button fields must stay assigned for their WithEvents Click handlers to fire. addMenus
     ''' assigns all three.
     ''' </summary>
-    Public WithEvents menuItem2 As Office.CommandBarButton
-    Public WithEvents menuItem3 As Office.CommandBarButton
+    Public WithEvents openObjectButton As Office.CommandBarButton
+    Public WithEvents graphAccessButton As Office.CommandBarButton
 
     ''' <summary>
     ''' Visio application used by OpenDB and drawDB. drawDB reads its ActivePage, which belongs to
@@ -909,8 +909,8 @@ Imports Access = Microsoft.Office.Interop.Access
         End If
 
         Logger.Trace("Exit  OpenDB")
-        ' Callers treat 0 as success: menuItem3_Click compares with 0, and OnStartupComplete uses
-        ' Not.
+        ' Callers treat 0 as success: graphAccessButton_Click compares with 0, and OnStartupComplete
+        ' uses Not.
         Return Rv
 
     End Function
@@ -1544,37 +1544,37 @@ Imports Access = Microsoft.Office.Interop.Access
 
 
             AccessCmd = drawBar.Item("Drawing Object Selected")
-            menuItem = AccessCmd.Controls.Add(Office.MsoControlType.msoControlButton, , , , True)
+            designViewButton = AccessCmd.Controls.Add(Office.MsoControlType.msoControlButton, , , , True)
             ' Set the caption
-            menuItem.Caption = "Access–Design View"
+            designViewButton.Caption = "Access–Design View"
             ' set button formatting
-            menuItem.Style = Office.MsoButtonStyle.msoButtonCaption
-            menuItem.Tag = "cbDesign"
+            designViewButton.Style = Office.MsoButtonStyle.msoButtonCaption
+            designViewButton.Tag = "cbDesign"
             ' finally make it visible
-            menuItem.Visible = True
+            designViewButton.Visible = True
 
-            menuItem2 = AccessCmd.Controls.Add(Office.MsoControlType.msoControlButton, , , , True)
+            openObjectButton = AccessCmd.Controls.Add(Office.MsoControlType.msoControlButton, , , , True)
             ' Set the caption
-            menuItem2.Caption = "Access–Open Object"
+            openObjectButton.Caption = "Access–Open Object"
             ' set button formatting
-            menuItem2.Style = Office.MsoButtonStyle.msoButtonCaption
-            menuItem2.Tag = "cbOpen"
+            openObjectButton.Style = Office.MsoButtonStyle.msoButtonCaption
+            openObjectButton.Tag = "cbOpen"
             ' finally make it visible
-            menuItem2.Visible = True
+            openObjectButton.Visible = True
 
 
             ''' Menu line 3 "Graph Access"
 
             AccessCmd = drawBar.Item("Drawing Object Selected")
 
-            menuItem3 = AccessCmd.Controls.Add(Office.MsoControlType.msoControlButton, , , , True)
+            graphAccessButton = AccessCmd.Controls.Add(Office.MsoControlType.msoControlButton, , , , True)
             ' Set the caption
-            menuItem3.Caption = "Graph Access"
+            graphAccessButton.Caption = "Graph Access"
             ' set button formatting
-            menuItem3.Style = Office.MsoButtonStyle.msoButtonCaption
-            menuItem3.Tag = "cbGraph"
+            graphAccessButton.Style = Office.MsoButtonStyle.msoButtonCaption
+            graphAccessButton.Tag = "cbGraph"
             ' finally make it visible
-            menuItem3.Visible = True
+            graphAccessButton.Visible = True
             '
             '-----------------------------------------------------------------------------------------
         Catch myException As Exception
@@ -1583,15 +1583,15 @@ Imports Access = Microsoft.Office.Interop.Access
     End Sub
     '
     ' design view
-    Private Sub menuItem_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles menuItem.Click
+    Private Sub designViewButton_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles designViewButton.Click
         edit_designView()
     End Sub
     ' open object
-    Private Sub menuItem2_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles menuItem2.Click
+    Private Sub openObjectButton_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles openObjectButton.Click
         edit_openView()
     End Sub
     ' graph access module
-    Private Sub menuItem3_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles menuItem3.Click
+    Private Sub graphAccessButton_Click(ByVal Ctrl As Office.CommandBarButton, ByRef CancelDefault As Boolean) Handles graphAccessButton.Click
         ' OpenDB(True) always starts a fresh Access instance and asks for a file, and each
         ' successful click draws into a new drawing.
         If OpenDB(True) = 0 Then
