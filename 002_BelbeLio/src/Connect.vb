@@ -927,9 +927,9 @@ Imports Access = Microsoft.Office.Interop.Access
         ' reports at x=7. Each object is then connected to the tables and queries named in its SQL
         ' or record source. db is closed at the end, and dbObj is quit if OpenDB started it.
         Dim playpage As Visio.Page
-        Dim masTable As Visio.Master
+        Dim master As Visio.Master
         Dim stnCollection As Visio.Document
-        Dim shpTable As Visio.Shape
+        Dim shape As Visio.Shape
 
         Dim strSysTables(7) As Object
         Dim querySRC() As Object
@@ -957,7 +957,7 @@ Imports Access = Microsoft.Office.Interop.Access
 
             ' first go thru tables
 
-            Dim tableName As Object
+            Dim tableDef As Object
             Dim queryName As String
             Dim query As Object
             Dim queryDefinition As String
@@ -981,13 +981,13 @@ Imports Access = Microsoft.Office.Interop.Access
             ' Documents are looked up by name, so the stencil loaded by OpenDB must still be open
             ' under exactly this name.
             stnCollection = VisApp2.Documents("Stencil2.VSS")
-            masTable = stnCollection.Masters("Table")
+            master = stnCollection.Masters("Table")
 
 
             ' write logging information about the document being opened
             WriteDocument(stnCollection, indent)
             ' write logging information about the master being opened
-            WriteMaster(masTable, indent)
+            WriteMaster(master, indent)
 
             Dim bFound As Boolean = False
 
@@ -1005,30 +1005,30 @@ Imports Access = Microsoft.Office.Interop.Access
             ' log information about the page being opened
             WritePage(playpage, indent)
 
-            shpTable = Nothing
+            shape = Nothing
             ' the i is for incrementing x and y values
 
-            Dim i2 As Integer = 1
+            Dim i As Integer = 1
             ' x stays fixed for each object kind and y steps down from 9. With a step of 1.0 the
             ' first table sits at y=8 and the ninth at y=0; any after that land at negative y.
             Dim x As Single = 1.0#
             Dim y As Single
-            Logger.Debug("<1> i = {0}    x = {1:f3}".PadLeft(indent), i2, x)
+            Logger.Debug("<1> i = {0}    x = {1:f3}".PadLeft(indent), i, x)
             Logger.Debug("For each myTables".PadLeft(indent))
             indent += 4
 
-            For Each tableName In myTables
+            For Each tableDef In myTables
                 canAdd = True
                 bFound = False
                 Dim a As Integer
                 ' log information about the table definition being opened
-                WriteTableDef(tableName, indent)
+                WriteTableDef(tableDef, indent)
 
                 Logger.Debug("For a: 1 to 7".PadLeft(indent))
                 For a = 1 To 7
                     ' The comparison is exact against these seven names only. A table not in the
                     ' list is drawn whatever its name.
-                    If tableName.Name = strSysTables(a) Then
+                    If tableDef.Name = strSysTables(a) Then
                         bFound = True
                     End If
                 Next
@@ -1038,21 +1038,21 @@ Imports Access = Microsoft.Office.Interop.Access
                 indent += 4
 
                 If bFound = False Then
-                    y = CSng(9.0# - i2 * 1.0#)
-                    Logger.Debug("Y = 9 - {0} * 1.0# = {1}".PadLeft(indent), i2, y)
-                    shpTable = playpage.Drop(masTable, x, y)
-                    WriteShape(shpTable, indent)
+                    y = CSng(9.0# - i * 1.0#)
+                    Logger.Debug("Y = 9 - {0} * 1.0# = {1}".PadLeft(indent), i, y)
+                    shape = playpage.Drop(master, x, y)
+                    WriteShape(shape, indent)
                     ' Shape names carry the object kind as a prefix. drawArrows, edit_designView,
                     ' edit_openView and QueryCancelSelectionDelete all depend on this "Table_"
                     ' form.
-                    shpTable.Name = "Table_" & tableName.Name
-                    shpTable.Text = "Table: " & tableName.Name
+                    shape.Name = "Table_" & tableDef.Name
+                    shape.Text = "Table: " & tableDef.Name
 
-                    WriteShape(shpTable, indent)
+                    WriteShape(shape, indent)
 
                     ' Only drawn tables are recorded, numbered from 1 in drop order.
-                    targetTables(i2) = tableName.Name
-                    i2 = i2 + 1
+                    targetTables(i) = tableDef.Name
+                    i = i + 1
 
                 End If
                 canAdd = False
@@ -1074,16 +1074,16 @@ Imports Access = Microsoft.Office.Interop.Access
             '	set the stencil file to a variable
             '		then set the specific master within the stencil to a variable
 
-            masTable = stnCollection.Masters("Query")
+            master = stnCollection.Masters("Query")
 
             ' log information about the query definition being opened
             WriteQueryDefs(myQueries, indent)
             ' log information about the master being opened
-            WriteMaster(masTable, indent)
+            WriteMaster(master, indent)
 
-            i2 = 1
+            i = 1
             x = 3.0#
-            Logger.Debug("<2> i = {0}   x = {1:f3}".PadLeft(indent), i2, x)
+            Logger.Debug("<2> i = {0}   x = {1:f3}".PadLeft(indent), i, x)
 
             Logger.Debug("For each queries".PadLeft(indent))
             indent += 4
@@ -1106,21 +1106,21 @@ Imports Access = Microsoft.Office.Interop.Access
                 Else
 
                     indent += 4
-                    y = CSng(9.0# - i2 * 1.0#)
+                    y = CSng(9.0# - i * 1.0#)
 
-                    shpTable = playpage.Drop(masTable, x, y)
-                    shpTable.Name = "Query_" & query.Name
-                    shpTable.Text = "Query: " & query.Name
-                    Logger.Debug("Y = 9 - {0} * 1.0# = {1}".PadLeft(indent), i2, y)
+                    shape = playpage.Drop(master, x, y)
+                    shape.Name = "Query_" & query.Name
+                    shape.Text = "Query: " & query.Name
+                    Logger.Debug("Y = 9 - {0} * 1.0# = {1}".PadLeft(indent), i, y)
                     Logger.Debug("queryCount={0}".PadLeft(indent), queryCount, y)
-                    WriteShape(shpTable, indent)
+                    WriteShape(shape, indent)
 
                     queryDefinition = query.SQL
-                    ' querySRC shares i2 with the layout, so its index is the query's drop order
+                    ' querySRC shares i with the layout, so its index is the query's drop order
                     ' among the visible queries.
-                    querySRC(i2) = query.Name
+                    querySRC(i) = query.Name
                     Logger.Debug("For b: 1 to tableCount={0}".PadLeft(indent), tableCount)
-                    Logger.Debug("query[{0}] Name = {1}".PadLeft(indent), i2, querySRC(i2))
+                    Logger.Debug("query[{0}] Name = {1}".PadLeft(indent), i, querySRC(i))
                     Logger.Debug("query SQL       = {0}".PadLeft(indent), queryDefinition)
 
                     indent += 4
@@ -1162,9 +1162,9 @@ Imports Access = Microsoft.Office.Interop.Access
                                 ' reverses the roles: the query shape is passed as head and the
                                 ' table as tail.
                                 If InStr(queryDefinition, "INTO ") Then
-                                    drawArrows(shpTable.Name, tableName1)          'this line draws arrow from query to table
+                                    drawArrows(shape.Name, tableName1)          'this line draws arrow from query to table
                                 Else
-                                    drawArrows(tableName1, shpTable.Name)          'this line draws arrow from table to query
+                                    drawArrows(tableName1, shape.Name)          'this line draws arrow from table to query
                                 End If
                                 indent = CInt(IIf((indent - 4) < 0, 0, indent - 4))
                             End If
@@ -1174,7 +1174,7 @@ Imports Access = Microsoft.Office.Interop.Access
                     indent = CInt(IIf((indent - 4) < 0, 0, indent - 4))
                     Logger.Debug("End (For b: 1 to tableCount={0})".PadLeft(indent), tableCount)
 
-                    i2 = i2 + 1
+                    i = i + 1
                     indent = CInt(IIf((indent - 4) < 0, 0, indent - 4))
 
                 End If
@@ -1235,13 +1235,13 @@ Imports Access = Microsoft.Office.Interop.Access
             'set the stencil file to a variable
             '	then set the specific master within the stencil to a variable
 
-            masTable = stnCollection.Masters("Form")
+            master = stnCollection.Masters("Form")
 
-            i2 = 1
+            i = 1
             x = 5.0#
 
-            Logger.Trace("<3> i = {0} x = {1}".PadLeft(indent), i2, x)
-            WriteMaster(masTable, indent)
+            Logger.Trace("<3> i = {0} x = {1}".PadLeft(indent), i, x)
+            WriteMaster(master, indent)
             Logger.Trace("Forms Count = {0}".PadLeft(indent), myForms.Count)
 
             Logger.Trace("For each Form (1)".PadLeft(indent))
@@ -1253,15 +1253,15 @@ Imports Access = Microsoft.Office.Interop.Access
                 canAdd = True
                 ' Forms and reports are spaced 1.5 apart, so the first sits at y=7.5 and the
                 ' second at 6.0.
-                y = CSng(9.0# - i2 * 1.5#)
+                y = CSng(9.0# - i * 1.5#)
 
 
-                shpTable = playpage.Drop(masTable, x, y)
-                shpTable.Name = "Form_" & Document.Name
-                shpTable.Text = "Form: " & Document.Name
-                Logger.Trace("Y = 9 - i={0} * 1.5 = {1}".PadLeft(indent), i2, x)
+                shape = playpage.Drop(master, x, y)
+                shape.Name = "Form_" & Document.Name
+                shape.Text = "Form: " & Document.Name
+                Logger.Trace("Y = 9 - i={0} * 1.5 = {1}".PadLeft(indent), i, x)
 
-                WriteShape(shpTable, indent)
+                WriteShape(shape, indent)
 
                 ' open the form hidden to get the recordsource of the form
                 dbObj.DoCmd.OpenForm(Document.name, Access.AcFormView.acNormal, , , Access.AcFormOpenDataMode.acFormReadOnly, Access.AcWindowMode.acHidden)
@@ -1293,7 +1293,7 @@ Imports Access = Microsoft.Office.Interop.Access
                                 Logger.Debug("StringForm = {0}".PadLeft(indent + 4), stringForm)
                             Loop
                             queryText1 = "Query_" & querySRC(b)
-                            drawArrows(queryText1, shpTable.Name)
+                            drawArrows(queryText1, shape.Name)
                             indent = CInt(IIf((indent - 4) < 0, 0, indent - 4))
 
                         End If
@@ -1313,14 +1313,14 @@ Imports Access = Microsoft.Office.Interop.Access
 
                             tableText = "Table_" & targetTables(b)
                             Logger.Debug("stringTable = {0}".PadLeft(indent + 4), tableText)
-                            drawArrows(tableText, shpTable.Name)
+                            drawArrows(tableText, shape.Name)
                         End If
                     End If
                 Next
                 indent = CInt(IIf((indent - 4) < 0, 0, indent - 4))
                 Logger.Trace("End (For a: 1 to tableCount={0})".PadLeft(indent), tableCount)
                 '********************************************************************
-                i2 = i2 + 1
+                i = i + 1
                 canAdd = False
 
             Next
@@ -1336,24 +1336,24 @@ Imports Access = Microsoft.Office.Interop.Access
             '	set the stencil file to a variable
             '		then set the specific master within the stencil to a variable
 
-            masTable = stnCollection.Masters("Report")
+            master = stnCollection.Masters("Report")
 
-            i2 = 1
+            i = 1
             x = 7.0#
-            WriteMaster(masTable, indent)
-            Logger.Debug("<1> i = {0} x = {1}".PadLeft(indent), i2, x)
+            WriteMaster(master, indent)
+            Logger.Debug("<1> i = {0} x = {1}".PadLeft(indent), i, x)
             indent += 4
             For Each Document In myReports
 
                 canAdd = True
-                y = CSng(9.0# - i2 * 1.5#)
+                y = CSng(9.0# - i * 1.5#)
 
-                shpTable = playpage.Drop(masTable, CSng(x), CSng(y))
-                shpTable.Name = "Report_" & Document.Name
-                shpTable.Text = "Report: " & Document.Name
-                Logger.Trace("Y = 9 - i={0} * 1.5 = {1}".PadLeft(indent), i2, x)
+                shape = playpage.Drop(master, CSng(x), CSng(y))
+                shape.Name = "Report_" & Document.Name
+                shape.Text = "Report: " & Document.Name
+                Logger.Trace("Y = 9 - i={0} * 1.5 = {1}".PadLeft(indent), i, x)
 
-                WriteShape(shpTable, indent)
+                WriteShape(shape, indent)
 
                 ' open the report hidden to get the recordsource of the report
                 dbObj.DoCmd.OpenReport(Document.name, Access.AcView.acViewPreview, , , Access.AcWindowMode.acHidden)
@@ -1381,7 +1381,7 @@ Imports Access = Microsoft.Office.Interop.Access
                                 Logger.Debug("stringReport = {0}".PadLeft(indent + 4), stringReport)
                             Loop
                             queryText1 = "Query_" & querySRC(b)
-                            drawArrows(queryText1, shpTable.Name)
+                            drawArrows(queryText1, shape.Name)
                             Logger.Debug("stringQuery = {0}".PadLeft(indent), queryText1)
                         End If
                     End If
@@ -1400,13 +1400,13 @@ Imports Access = Microsoft.Office.Interop.Access
                         If InStr(stringReport, tableText) Then
                             tableText = "Table_" & targetTables(b)
                             Logger.Debug("stringTable = {0}".PadLeft(indent + 4), tableText)
-                            drawArrows(tableText, shpTable.Name)
+                            drawArrows(tableText, shape.Name)
                         End If
                     End If
                 Next
                 indent = CInt(IIf((indent - 4) < 0, 0, indent - 4))
 
-                i2 = i2 + 1
+                i = i + 1
                 canAdd = False
             Next
             indent = CInt(IIf((indent - 4) < 0, 0, indent - 4))
@@ -1451,8 +1451,8 @@ Imports Access = Microsoft.Office.Interop.Access
         End Try
         '
         playpage = Nothing
-        masTable = Nothing
-        shpTable = Nothing
+        master = Nothing
+        shape = Nothing
         '
 
         Logger.Trace("Exit  drawDB")
