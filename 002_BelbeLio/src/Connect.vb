@@ -76,10 +76,6 @@ Imports Access = Microsoft.Office.Interop.Access
 
 
         Logger.Trace("New")
-
-        '	these settings can be changed during runtime if necessary
-        Logger.TraceEnable = True
-        Logger.DebugEnable = True
     End Sub
 
     Public Sub OnAddInsUpdate(ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnAddInsUpdate
@@ -324,7 +320,7 @@ Imports Access = Microsoft.Office.Interop.Access
                         End If
                         ' if user hit cancel, otherwise continue
                         If Not dbCanceled Then
-                            Dim AccessApp As New Access.Application
+                            Dim AccessApp As Access.Application
                             ' connect to active access instance
                             AccessApp = GetObject(db_filename, "access.application")
                             ' GetObject with a file path binds to an Access instance holding that
@@ -350,7 +346,7 @@ Imports Access = Microsoft.Office.Interop.Access
                         End If
                         ' if user hit cancel, otherwise continue
                         If Not dbCanceled Then
-                            Dim AccessApp As New Access.Application
+                            Dim AccessApp As Access.Application
                             ' connect to active access instance
                             AccessApp = GetObject(db_filename, "access.application")
                             AccessApp.Visible = True
@@ -373,7 +369,7 @@ Imports Access = Microsoft.Office.Interop.Access
                         End If
                         ' if user hit cancel, otherwise continue
                         If Not dbCanceled Then
-                            Dim AccessApp As New Access.Application
+                            Dim AccessApp As Access.Application
                             ' connect to active access instance
                             AccessApp = GetObject(db_filename, "access.application")
                             AccessApp.Visible = True
@@ -396,7 +392,7 @@ Imports Access = Microsoft.Office.Interop.Access
                         End If
                         ' if user hit cancel, otherwise continue
                         If Not dbCanceled Then
-                            Dim AccessApp As New Access.Application
+                            Dim AccessApp As Access.Application
                             ' connect to active access instance
                             AccessApp = GetObject(db_filename, "access.application")
                             AccessApp.Visible = True
@@ -460,7 +456,6 @@ Imports Access = Microsoft.Office.Interop.Access
                         End If
 
                         If Not dbCanceled Then
-                            DBC = New Access.Application ' Instantiate an instance of a DB type
                             DBC = GetObject(db_filename, "access.application")
                             ' Access's own confirmation for object deletions is switched on before
                             ' DeleteObject runs. The object name comes from the shape name drawDB
@@ -496,7 +491,6 @@ Imports Access = Microsoft.Office.Interop.Access
                         End If
 
                         If Not dbCanceled Then
-                            DBC = New Access.Application ' Instantiate an instance of a DB type
                             DBC = GetObject(db_filename, "access.application")
                             DBC.SetOption("Confirm Document Deletions", True)
                             ' Strip off the "Query_" prefix - the actual Query.Name is just "name"
@@ -529,7 +523,6 @@ Imports Access = Microsoft.Office.Interop.Access
                         End If
 
                         If Not dbCanceled Then
-                            DBC = New Access.Application ' Instantiate an instance of a DB type
                             DBC = GetObject(db_filename, "access.application")
                             DBC.SetOption("Confirm Document Deletions", True)
                             ' Strip off the "Report_" prefix - the name of the object is just "name"
@@ -562,7 +555,6 @@ Imports Access = Microsoft.Office.Interop.Access
                         End If
 
                         If Not dbCanceled Then
-                            DBC = New Access.Application ' Instantiate an instance of a DB type
                             DBC = GetObject(db_filename, "access.application")
                             DBC.SetOption("Confirm Document Deletions", True)
                             ' Strip off the "Form_" prefix - the name of the object is just "name"
@@ -610,9 +602,6 @@ Imports Access = Microsoft.Office.Interop.Access
         Logger.Trace("Enter edit_designView")
 
         Try
-            ' launch dialog to get access database filename
-            Dim dFile As New OpenFileDialog()
-
             ' Get a pointer to the visio application
             Dim visioApp As Visio.Application
             visioApp = GetObject(Nothing, "Visio.Application")
@@ -640,7 +629,6 @@ Imports Access = Microsoft.Office.Interop.Access
                 ' this assumes that the mdb file that we want
                 '  is the one that happens to be the active Access application
                 If vsoShape.Master.Name = "Table" Then
-                    theAccessApp = dbObj
                     Logger.Debug("edit_designView: whatev.OpenTable({0}, AcView.acViewDesign)", strShpName)
                     theAccessApp.DoCmd.OpenTable(strShpName, Access.AcView.acViewDesign, Access.AcOpenDataMode.acEdit)
                     vsoApplication.DoCmd(1865)
@@ -891,7 +879,6 @@ Imports Access = Microsoft.Office.Interop.Access
                 Catch ex As Exception
                     Logger.ErrorMsg("OpenDB_4: {0}", ex.Message)
                 End Try
-            Else
             End If
             Logger.Debug("OpenDB: db_filename = {0}", db_filename)
             Logger.Debug("OpenDB: Rv          = {0}", Rv)
@@ -1348,7 +1335,7 @@ Imports Access = Microsoft.Office.Interop.Access
                 canAdd = True
                 y = CSng(9.0# - i * 1.5#)
 
-                shape = playpage.Drop(master, CSng(x), CSng(y))
+                shape = playpage.Drop(master, x, y)
                 shape.Name = "Report_" & Document.Name
                 shape.Text = "Report: " & Document.Name
                 Logger.Trace("Y = 9 - i={0} * 1.5 = {1}".PadLeft(indent), i, x)

@@ -1,8 +1,5 @@
 Imports System.Diagnostics
 ''' <summary>
-'''   Logger functions
-''' </summary>
-''' <summary>
 ''' Has only shared members, and MustInherit keeps it from being instantiated directly. Output goes
 ''' through System.Diagnostics.Debug, so it reaches listeners only in builds that define the DEBUG
 ''' constant.
