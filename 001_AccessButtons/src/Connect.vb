@@ -53,7 +53,7 @@ Imports Extensibility
             ' without duplicates.
             belbeLioMenu = CommandBarObj.Controls.Add(Type:=MsoControlType.msoControlPopup, Temporary:=True)
 
-            ' The ampersand makes L the menu's access key.
+            ' The ampersand makes B the menu's access key.
             belbeLioMenu.Caption = "&BelbeLio"
 
             visioButton = belbeLioMenu.Controls.Add(Type:=MsoControlType.msoControlButton, Temporary:=True)
